@@ -455,7 +455,7 @@ Namespace Application
         ''' CreateSubKey get a path relative to the hive. For example, "HKCU\Software\A\B" sets
         ''' CurrentUser and leaves "Software\A\B".
         ''' </summary>
-        Private Shared Sub SetHive(ByRef registryHive As Microsoft.Win32.RegistryKey, ByRef keyName As String)
+        Friend Shared Sub SetHive(ByRef registryHive As Microsoft.Win32.RegistryKey, ByRef keyName As String)
             Dim position As Integer = keyName.IndexOf("\")
             ' With no backslash, or with an unknown prefix below, neither argument changes. The
             ' caller's hive then stays Nothing, its next call throws, and its Catch takes over.

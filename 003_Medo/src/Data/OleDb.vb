@@ -44,14 +44,14 @@ Namespace Data
                 ' exists, sr is Nothing and the next line throws, which is also caught.
                 Dim sr As System.IO.Stream = _
                       System.Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream( _
-                      Reflection.Assembly.GetExecutingAssembly.GetName.Name + ".empty.mdb")
+                      System.Reflection.Assembly.GetExecutingAssembly.GetName.Name + ".empty.mdb")
                 ' VB array bounds are inclusive, so a 4096-byte stream needs an upper bound of
                 ' 4095.
                 ReDim FileBytes(CInt(sr.Length) - 1)
                 sr.Read(FileBytes, 0, CInt(sr.Length))
                 ' FileMode.CreateNew throws when path already exists, so an existing database is
                 ' never overwritten; the Catch below ends the method silently in that case.
-                Dim fs As New IO.FileStream(path, IO.FileMode.CreateNew)
+                Dim fs As New System.IO.FileStream(path, System.IO.FileMode.CreateNew)
                 fs.Write(FileBytes, 0, CInt(sr.Length))
                 fs.Close()
             Catch ex As Exception

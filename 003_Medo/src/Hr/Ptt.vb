@@ -1,13 +1,13 @@
 Namespace Hr
     Partial Public Class Ptt
         ''' <summary>
-        ''' The upper bound 6940 gives 6941 slots in each of the four parallel arrays. Index i in
-        ''' one array describes the same entry in the others.
+        ''' InitPTT sizes the four parallel arrays to the rows of its data file. Index i in one
+        ''' array describes the same entry in the others.
         ''' </summary>
-        Private Shared xPostNumber(6940) As Integer
-        Private Shared xIsCentral(6940) As Boolean
-        Private Shared xCity(6940) As String
-        Private Shared xRegion(6940) As String
+        Private Shared xPostNumber() As Integer
+        Private Shared xIsCentral() As Boolean
+        Private Shared xCity() As String
+        Private Shared xRegion() As String
 
 #Region " Find data "
         ''' <summary>
@@ -315,7 +315,7 @@ Namespace Hr
         ''' </summary>
         Public Shared ReadOnly Property Count() As Integer
             Get
-                ' This is the fixed array length, 6941. Valid indexes are 0 to Count - 1.
+                ' This is the number of rows InitPTT read. Valid indexes are 0 to Count - 1.
                 Return Ptt.xPostNumber.Length
             End Get
         End Property
