@@ -143,7 +143,7 @@ Namespace Application
                 regKey = Nothing
 
                 If xUseCache Then
-                    xCacheHash.Add(valueName, value)
+                    xCacheHash(valueName) = value
                 End If
             Catch ex As Exception
             End Try
@@ -168,7 +168,7 @@ Namespace Application
                 If xUseCache Then
                     ' Cached values are kept as strings, so 42 is cached as "42" and converted
                     ' back by CToInteger on the next read.
-                    xCacheHash.Add(valueName, CType(value, String))
+                    xCacheHash(valueName) = CType(value, String)
                 End If
             Catch ex As Exception
             End Try

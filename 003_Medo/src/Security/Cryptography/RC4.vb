@@ -25,7 +25,7 @@ Namespace Security.Cryptography
             Dim keyLength As Integer = Helper.GetUpperBound(key) + 1
             If keyLength > 0 Then
                 Dim j As Integer = 0
-                For i = 0 To keyLength - 1
+                For i = 0 To sBox.Length - 1
                     j = (j + CInt(sBox(i)) + CInt(key(i Mod keyLength))) Mod 256
                     Helper.Swap(sBox(i), sBox(j))
                 Next i
