@@ -403,10 +403,15 @@ typedef struct {
     int reservedInt, flagsEx;
 } OPENFILENAME;
 
+static char *last_separator(char *path) {
+    char *slash = strrchr(path, '/'), *backslash = strrchr(path, '\\');
+    return !slash || (backslash && backslash > slash) ? backslash : slash;
+}
+
 API void RtlZeroMemory(void *memory, int size) { memset(memory, 0, size); }
 
-/* One path, or with OFN_ALLOWMULTISELECT paths in one folder separated by "|": the folder,
-   each name, each ending in NUL, and a closing NUL. */
+/* One path, or with OFN_ALLOWMULTISELECT paths in one folder separated by "|" (with "/" or
+   "\\" between folder and name): the folder, each name, each ending in NUL, and a closing NUL. */
 API int GetOpenFileName(OPENFILENAME *ofn) {
     const char *choice = getenv("OPENFILENAME");
     if (!choice || !*choice) return 0;
@@ -417,13 +422,13 @@ API int GetOpenFileName(OPENFILENAME *ofn) {
         n = strlen(text) + 1;
         memcpy(out, text, n);
     } else {
-        char *save, *path = strtok_r(text, "|", &save), *slash = strrchr(path, '/');
+        char *save, *path = strtok_r(text, "|", &save), *slash = last_separator(path);
         if (slash) {
             memcpy(out, path, (size_t)(slash - path));
             n = (size_t)(slash - path) + 1;
         }
         for (; slash && path; path = strtok_r(NULL, "|", &save)) {
-            char *name = strrchr(path, '/');
+            char *name = last_separator(path);
             name = name ? name + 1 : path;
             strcpy(out + n, name);
             n += strlen(name) + 1;

@@ -3,17 +3,12 @@
 ''' its user and prints what it sees; the sample's own Exit ends that process.
 ''' </summary>
 Public Class SampleRun
-    Public ReadOnly Seen As New Dictionary(Of String, String)
+    Public ReadOnly Seen As Dictionary(Of String, String)
     Public ReadOnly ExitCode As Integer
 
     Public Sub New()
-        Using run As New Child("mono", IO.Path.Combine(IO.Path.GetDirectoryName(GetType(SampleRun).Assembly.Location), "Tests.exe"), "sample")
-            Assert.True(run.Process.WaitForExit(60000), "the sample ends after Exit")
-            run.Process.WaitForExit()
-            For Each line In run.Lines
-                Dim parts = line.Split({"="c}, 2)
-                If parts.Length = 2 Then Seen(parts(0)) = parts(1)
-            Next
+        Using run As New Child("mono", Child.TestsExe, "sample")
+            Seen = run.Seen()
             ExitCode = run.Process.ExitCode
         End Using
     End Sub

@@ -19,6 +19,13 @@ Public Class Child
         End Get
     End Property
 
+    ''' <summary>This test assembly, whose Main has child-process modes.</summary>
+    Public Shared ReadOnly Property TestsExe As String
+        Get
+            Return GetType(Child).Assembly.Location
+        End Get
+    End Property
+
     Public ReadOnly Process As Process
     Public ReadOnly Lines As New BlockingCollection(Of String)
 
@@ -35,6 +42,18 @@ Public Class Child
         Dim line As String = Nothing
         Lines.TryTake(line, 10000)
         Return line
+    End Function
+
+    ''' <summary>Waits for the end of the process and reads its "key=value" lines.</summary>
+    Public Function Seen() As Dictionary(Of String, String)
+        Assert.True(Process.WaitForExit(60000), "the child process ends by itself")
+        Process.WaitForExit()
+        Dim result As New Dictionary(Of String, String)
+        For Each line In Lines
+            Dim parts = line.Split({"="c}, 2)
+            If parts.Length = 2 Then result(parts(0)) = parts(1)
+        Next
+        Return result
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
