@@ -16,6 +16,8 @@ Public Class LegacyTests
         Assert.Equal(65, Legacy.Asc("A"c))
         Assert.Equal(66, Legacy.Asc("Bc"))
         Assert.Equal("A", Legacy.Chr(CByte(65)))
+        Assert.Equal(Legacy.vbCr, Legacy.Chr(CByte(13)))
+        Assert.Equal(9, Legacy.Asc(Legacy.Chr(9)))
         Assert.Equal(42, Legacy.IIf(True, 42, 7))
         Assert.Equal("no", Legacy.IIf(False, "yes", "no"))
         Assert.Equal("Hello Big World", Legacy.GetProperCase("hello big world"))

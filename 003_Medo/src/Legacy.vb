@@ -50,17 +50,17 @@ Public Class Legacy
     End Function
 
     Public Shared Function Chr(ByVal data As Byte) As String
-        Return Medo.Convert.CToString(data, True)
+        Return Medo.Convert.CToString(data, False)
     End Function
     ''' <summary>
     ''' Visual Basic's Mod keeps the sign. 300 gives 44, but -1 gives -1, and the conversion to Byte
     ''' then throws OverflowException.
     ''' </summary>
     Public Shared Function Chr(ByVal data As Short) As String
-        Return Medo.Convert.CToString(CType((data Mod 256), Byte), True)
+        Return Medo.Convert.CToString(CType((data Mod 256), Byte), False)
     End Function
     Public Shared Function Chr(ByVal data As Integer) As String
-        Return Medo.Convert.CToString(CType((data Mod 256), Byte), True)
+        Return Medo.Convert.CToString(CType((data Mod 256), Byte), False)
     End Function
 
     ''' <summary>
