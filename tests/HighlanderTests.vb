@@ -31,6 +31,14 @@ Public Class HighlanderTests
     End Sub
 
     <Fact>
+    Public Sub FirstCopyEndsWhenItsMainReturns()
+        Using first As New Child("mono", Child.TestsExe, "highlander")
+            Assert.Equal("False", first.NextLine())
+            Assert.True(first.Process.WaitForExit(10000), "the pipe thread keeps no process alive")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MalformedMessageIsDroppedAndTheLoopGoesOn()
         Using first = Launch()
             Assert.StartsWith("Running", first.NextLine())

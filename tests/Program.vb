@@ -13,6 +13,9 @@ Public Module Program
                 For Each name In {"FullName", "Name", "Version", "VersionMajor", "VersionMinor", "VersionBuild", "VersionRevision", "VersionDate", "Company", "Copyright", "Description", "Product", "Title", "Trademark"}
                     Console.WriteLine(name & "=" & Convert.ToString(a.GetProperty(name).GetValue(Nothing), Globalization.CultureInfo.InvariantCulture))
                 Next
+            Case "highlander"
+                ' A first copy whose Main returns, with no End.
+                Console.WriteLine(Highlander.Highlander.IsAlreadyStarted)
             Case "profile"
                 Medo.Application.Profile.KeyName = args(1)
                 Console.WriteLine(Medo.Application.Profile.Read("Override", "default"))

@@ -50,7 +50,9 @@ Public Class Highlander
         IsAlreadyStarted = Not bIsFirstInstance
 
         If Not IsAlreadyStarted Then
-            ' We were the first. Create thread and wait for subsequent instances.
+            ' We were the first. Create thread and wait for subsequent instances. It is a
+            ' background thread, so it keeps no process alive after its program ends.
+            _thrThread.IsBackground = True
             _thrThread.Start()
         Else
             ' We were a subsequent instance.
@@ -71,9 +73,19 @@ Public Class Highlander
 
             ' Create new named pipe object and open it.
             Dim np As New NamedPipe(Highlander.Name)
-            ' This throws if the first copy has not created its pipe yet, or if the pipe is
-            ' busy. From a shared constructor, that surfaces as a TypeInitializationException.
-            np.OpenExisting()
+            ' The first copy may not have created its pipe yet, or the pipe may be busy with
+            ' another launch, so this tries again for up to ten seconds. Only then does the
+            ' error surface, from a shared constructor as a TypeInitializationException.
+            Dim waited As Int32 = 0
+            Do
+                Try
+                    np.OpenExisting()
+                    Exit Do
+                Catch ex As InvalidOperationException When waited < 10000
+                    Thread.Sleep(100)
+                    waited += 100
+                End Try
+            Loop
             ' GetBuffer returns the whole backing array, including unused zeroed capacity past
             ' the written length. The reader stops after count strings, so those trailing
             ' zeros are ignored.
@@ -227,7 +239,8 @@ Class NamedPipe
 
     Public Sub Connect()
         Dim result As Int32 = NativeMethods.ConnectNamedPipe(Me.Handle, 0)
-        If result = 0 Then Throw New InvalidOperationException("ConnectNamedPipe failed.")
+        ' A client that came between Disconnect and this call leaves the pipe connected.
+        If result = 0 AndAlso Marshal.GetLastWin32Error <> NativeMethods.ERROR_PIPE_CONNECTED Then Throw New InvalidOperationException("ConnectNamedPipe failed.")
     End Sub
 
     Public Sub Disconnect()
@@ -261,6 +274,7 @@ Class NamedPipe
 
 #Region "PInvoke external methods"
     Private Class NativeMethods
+        Friend Const ERROR_PIPE_CONNECTED As Int32 = 535
         Friend Const FILE_FLAG_WRITE_THROUGH As Int32 = &H80000000
         Friend Const FILE_SHARE_READ As Int32 = &H1
         Friend Const FILE_SHARE_WRITE As Int32 = &H2
