@@ -21,7 +21,7 @@ Public Enum ByteFriendlyName As Byte
     [BS] = 8
     [HT] = 9
     [LF] = 10
-    UT = 11
+    VT = 11
     [FF] = 12
     [CR] = 13
     [SO] = 14

@@ -75,6 +75,7 @@ Namespace Application
                     ' If the key does not exist, OpenSubKey returns Nothing and this line throws,
                     ' so the Catch returns defaultValue.
                     result = registryHive.GetValue(valueName, defaultValue).ToString
+                    registryHive.Close()
                     registryHive = Nothing
                 Catch ex As Exception
                     result = defaultValue
@@ -112,6 +113,7 @@ Namespace Application
                     ' A value stored as text, such as "12", is converted here too. A value that
                     ' cannot convert throws, and the default is used.
                     result = CType(registryHive.GetValue(valueName, defaultValue), Integer)
+                    registryHive.Close()
                     registryHive = Nothing
                 Catch ex As Exception
                     result = defaultValue
@@ -120,6 +122,7 @@ Namespace Application
                 Try
                     result = CInt(System.Configuration.ConfigurationSettings.AppSettings(valueName))
                 Catch ex As Exception
+                    result = defaultValue
                 End Try
             End If
             Write(valueName, result)
@@ -140,6 +143,7 @@ Namespace Application
                 If regKey Is Nothing Then regKey = registryHive.CreateSubKey(keyname)
 
                 regKey.SetValue(valueName, value)
+                regKey.Close()
                 regKey = Nothing
 
                 If xUseCache Then
@@ -163,6 +167,7 @@ Namespace Application
                 If regKey Is Nothing Then regKey = registryHive.CreateSubKey(keyname)
 
                 regKey.SetValue(valueName, value)
+                regKey.Close()
                 regKey = Nothing
 
                 If xUseCache Then
@@ -213,8 +218,7 @@ Namespace Application
                 ' parses the same under another.
                 Return Convert.CToDateTimeFromInvariant(Read(valueName, Convert.CToInvariant(defaultvalue)))
             Catch ex As Exception
-                ' Nothing for a Date is its zero value, 1 January of year 1, not defaultvalue.
-                Return Nothing
+                Return defaultvalue
             End Try
         End Function
 

@@ -49,10 +49,11 @@ Namespace Data
                 ' 4095.
                 ReDim FileBytes(CInt(sr.Length) - 1)
                 sr.Read(FileBytes, 0, CInt(sr.Length))
+                sr.Close()
                 ' FileMode.CreateNew throws when path already exists, so an existing database is
                 ' never overwritten; the Catch below ends the method silently in that case.
                 Dim fs As New System.IO.FileStream(path, System.IO.FileMode.CreateNew)
-                fs.Write(FileBytes, 0, CInt(sr.Length))
+                fs.Write(FileBytes, 0, FileBytes.Length)
                 fs.Close()
             Catch ex As Exception
 

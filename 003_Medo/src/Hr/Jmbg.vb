@@ -24,7 +24,7 @@ Public Class Jmbg
                 Dim xTestDate As Date = New Date(xYear, xMonth, xDate)
                 ' Formatting the parsed date back and comparing rejects prefixes that parse to the
                 ' same date but are written differently, such as with a sign or a space.
-                If xTestDate.ToString("ddMM") + xTestDate.ToString("yyyy").Substring(1, 3) <> jmbg.Substring(0, 7) Then Return False
+                If xTestDate.ToString("ddMM", Globalization.CultureInfo.InvariantCulture) + xTestDate.ToString("yyyy", Globalization.CultureInfo.InvariantCulture).Substring(1, 3) <> jmbg.Substring(0, 7) Then Return False
 
                 ' Izracunavanje kontrolne cifre
                 'The 13th digit is the control digit and it is automatically set when an ID number is created.
@@ -107,8 +107,8 @@ Public Class Jmbg
                 Dim xTestDate As Date = New Date(xYear, xMonth, xDate)
                 ' The date prefix is rewritten in its canonical form. An impossible date throws
                 ' instead of being repaired.
-                If xTestDate.ToString("ddMM") + xTestDate.ToString("yyyy").Substring(1, 3) <> jmbg.Substring(0, 7) Then
-                    jmbg = xTestDate.ToString("ddMM") + xTestDate.ToString("yyyy").Substring(1, 3) + jmbg.Substring(7, 5)
+                If xTestDate.ToString("ddMM", Globalization.CultureInfo.InvariantCulture) + xTestDate.ToString("yyyy", Globalization.CultureInfo.InvariantCulture).Substring(1, 3) <> jmbg.Substring(0, 7) Then
+                    jmbg = xTestDate.ToString("ddMM", Globalization.CultureInfo.InvariantCulture) + xTestDate.ToString("yyyy", Globalization.CultureInfo.InvariantCulture).Substring(1, 3) + jmbg.Substring(7, 5)
                 End If
 
                 'Izracunavanje kontrolne cifre

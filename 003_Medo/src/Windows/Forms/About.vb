@@ -44,7 +44,10 @@ Namespace Windows.Forms
 
             owner.Cursor = oldCursor
             oldCursor = Nothing
-            Return frm.ShowDialog(owner)
+            ' A modal form is not disposed when it closes, so it is disposed here.
+            Dim result As DialogResult = frm.ShowDialog(owner)
+            frm.Dispose()
+            Return result
         End Function
 
 #Region " Form "
