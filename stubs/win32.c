@@ -4,11 +4,12 @@
  * with Unix means.
  *   - Named pipes (Highlander): a pipe name maps to a Unix domain socket file in the
  *     temporary folder; handles are file descriptors.
- *   - Serial ports (Medo.IO.Com): "COMn" opens the terminal device named by the environment
- *     variable COMn, else /dev/ttyS(n-1); settings go through termios.
+ *   - Serial ports (Medo.IO.Com): "COMn" or "\\.\COMn" opens the terminal device named by the
+ *     environment variable COMn, else /dev/ttyS(n-1), for one user at a time (flock); settings
+ *     go through termios.
  *   - The open-file dialog (Medo.Windows.Forms.OpenFileDialog): no dialog is shown; the
  *     environment variable OPENFILENAME holds the user's choice, and without it the dialog
- *     is cancelled.
+ *     is cancelled; OPENFILENAME_READONLY set ticks the read-only box where it is shown.
  * Built by stubs/build.sh as libkernel32.dll.so.
  */
 #include <errno.h>
@@ -18,6 +19,7 @@
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
+#include <sys/file.h>
 #include <sys/ioctl.h>
 #include <sys/socket.h>
 #include <sys/un.h>
@@ -151,6 +153,7 @@ static int open_file(const char *name) {
     }
     int port;
     char device[64];
+    if (strncmp(name, "\\\\.\\", 4) == 0) name += 4;   /* the device namespace, \\.\COMn */
     if (strncasecmp(name, "COM", 3) != 0 || sscanf(name + 3, "%d", &port) != 1 || port < 1) return -1;
     char variable[16];
     snprintf(variable, sizeof variable, "COM%d", port);
@@ -161,7 +164,8 @@ static int open_file(const char *name) {
     }
     int fd = open(path, O_RDWR | O_NOCTTY | O_NONBLOCK);
     if (fd < 0) return -1;
-    if (!valid(fd) || !isatty(fd)) {
+    /* A serial port is opened for one user at a time. */
+    if (!valid(fd) || !isatty(fd) || flock(fd, LOCK_EX | LOCK_NB) != 0) {
         close(fd);
         return -1;
     }
@@ -341,7 +345,7 @@ API int SetCommTimeouts(int h, const COMMTIMEOUTS *timeouts) {
     return 1;
 }
 
-API int EscapeCommFunction(int h, long long function) {
+API int EscapeCommFunction(int h, int function) {
     if (!serial(h)) return 0;
     int dtr = TIOCM_DTR, rts = TIOCM_RTS;
     switch (function) {
@@ -436,6 +440,8 @@ API int GetOpenFileName(OPENFILENAME *ofn) {
     }
     int chosen = n > 0 && (int)n + 1 <= ofn->maxFile;
     if (chosen) memcpy(ofn->file, out, n + 1);
+    /* OPENFILENAME_READONLY: the user ticks the read-only box, where it is shown. */
+    if (chosen && !(ofn->flags & 0x4) && getenv("OPENFILENAME_READONLY")) ofn->flags |= 0x1;
     free(text);
     free(out);
     return chosen;

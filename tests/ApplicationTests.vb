@@ -32,6 +32,10 @@ Public Class ApplicationTests
         Assert.True(Medo.Application.Assembly.IsAlreadyStarted)
         Assert.False(Medo.Application.Assembly.IsAlreadyStarted(True, True))
         Assert.True(Medo.Application.Assembly.IsAlreadyStarted(True, True))
+        ' A copy in another user's session holds the name under the Global\ prefix.
+        Using other As New Threading.Mutex(True, "Global\" & System.Windows.Forms.Application.ExecutablePath.Replace("\", "/"))
+            Assert.True(Medo.Application.Assembly.IsAlreadyStarted(True, False))
+        End Using
     End Sub
 
     <Fact>
@@ -48,6 +52,17 @@ Public Class ApplicationTests
             Assert.Equal({"Warning", "7", "disk low", Medo.Application.Assembly.Name}, fields.Skip(1))
             Assert.Equal({"Error", "21000"}, lines(1).Split(","c).Skip(1).Take(2))
             Assert.Contains("boom", String.Join(vbLf, lines))
+            ' Read as CSV, each write is one record of five fields, commas and line breaks kept.
+            Log.Write(LogType.Information, 8, "one, ""two""")
+            Using csv As New FileIO.TextFieldParser(file) With {.Delimiters = {","}, .HasFieldsEnclosedInQuotes = True}
+                Dim records As New List(Of String())
+                Do Until csv.EndOfData
+                    records.Add(csv.ReadFields())
+                Loop
+                Assert.Equal({5, 5, 5}, records.Select(Function(r) r.Length))
+                Assert.Contains(Environment.NewLine & "boom", records(1)(3))
+                Assert.Equal("one, ""two""", records(2)(3))
+            End Using
         Finally
             Log.FileName = ""
             IO.File.Delete(file)

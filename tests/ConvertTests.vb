@@ -61,6 +61,7 @@ Public Class ConvertTests
     Public Sub HexOfBytesAndNumbers()
         Assert.Equal(New Byte() {&H12, &HAC, &H41, &H7B}, Convert.CToByteArrayFromHex("12ac417B"))
         Assert.Null(Convert.CToByteArrayFromHex("ABC"))
+        Assert.Null(Convert.CToByteArrayFromHex("0G"))
         Assert.Equal("FF", Convert.CToHex(CByte(255)))
         Assert.Equal("000AFF", Convert.CToHex(New Byte() {0, 10, 255}))
         Assert.Equal("0", Convert.CToHex(0))
@@ -100,6 +101,7 @@ Public Class ConvertTests
         Assert.Equal(Color.Black, Convert.CToColor("xFF9933"))
         Assert.Equal(Color.Black, Convert.CToColor("x80FF0010"))
         Assert.Equal(Color.Black, Convert.CToColor("nothing"))
+        Assert.Equal(Color.Black, Convert.CToColor("orange"))
         Assert.Equal(Color.Black, Convert.CToColor(Nothing))
     End Sub
 
@@ -109,6 +111,8 @@ Public Class ConvertTests
         Assert.Equal("26328327", Convert.CToPAlpha(New Byte() {1, 2, 3, 4, 5}))
         ' "Hello" -> 01001 00001 10010 10110 11000 11011 00011 01111 -> 9 1 18 22 24 27 3 15
         Assert.Equal("B3LQSV5H", Convert.CToPAlpha("Hello", True))
+        ' 11111111 -> 11111 111(00) -> 31 28: the last bits fill the last character from its top.
+        Assert.Equal("ZW", Convert.CToPAlpha(New Byte() {255}))
         Assert.Null(Convert.CToPAlpha(New Byte() {}))
     End Sub
 

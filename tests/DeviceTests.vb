@@ -10,6 +10,7 @@ Public Class OpenFileDialogTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Environment.SetEnvironmentVariable("OPENFILENAME", Nothing)
+        Environment.SetEnvironmentVariable("OPENFILENAME_READONLY", Nothing)
     End Sub
 
     <Fact>
@@ -28,6 +29,28 @@ Public Class OpenFileDialogTests
         Assert.Equal(DialogResult.OK, dialog.ShowDialog())
         Assert.Equal({"C:\Docs\a.txt", "C:\Docs\b.txt"}, dialog.FileNames)
         Assert.Equal("C:\Docs\a.txt", dialog.FileName)
+    End Sub
+
+    <Fact>
+    Public Sub InitialDirectoryStaysForTheNextShow()
+        Environment.SetEnvironmentVariable("OPENFILENAME", "C:\Docs\a.txt")
+        Dim dialog As New Medo.Windows.Forms.OpenFileDialog() With {.InitialDirectory = "C:\Docs"}
+        Assert.Equal(DialogResult.OK, dialog.ShowDialog())
+        Assert.Equal("C:\Docs", dialog.InitialDirectory)
+        Dim restoring As New Medo.Windows.Forms.OpenFileDialog() With {.RestoreDirectory = True}
+        Assert.Equal(DialogResult.OK, restoring.ShowDialog())
+        Assert.Equal(DialogResult.OK, restoring.ShowDialog())
+    End Sub
+
+    <Fact>
+    Public Sub ReadOnlyBoxIsReadBackWhereItIsShown()
+        Environment.SetEnvironmentVariable("OPENFILENAME", "C:\Docs\a.txt|C:\Docs\b.txt")
+        Environment.SetEnvironmentVariable("OPENFILENAME_READONLY", "1")
+        For Each multiSelect In {False, True}
+            Dim shown As New Medo.Windows.Forms.OpenFileDialog(multiSelect) With {.ShowReadOnly = True}
+            Assert.Equal(DialogResult.OK, shown.ShowDialog())
+            Assert.True(shown.ReadOnlyChecked)
+        Next
     End Sub
 
     <Fact>
@@ -168,6 +191,22 @@ Public Class ComTests
                                   one.BREAKEnable = False
                                   Assert.Equal({False, False, False, False}, {one.CDHolding, one.CTSHolding, one.DSRHolding, one.RINGHolding})
                               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub OpenAgainKeepsThePortAndRejectedSettingsLeaveItClosed()
+        OnCable("9600,n,8,1", Sub(one, two)
+                                  one.Open()
+                                  Assert.True(one.IsOpen)
+                                  one.Write("again")
+                                  Assert.Equal("again", ReadText(two, 5))
+                              End Sub)
+        Dim wrongSpeed As New Com(1, 12345)
+        wrongSpeed.Open()
+        Assert.False(wrongSpeed.IsOpen)
+        Dim wrongParity As New Com(1, 9600) With {.Parity = CType(7, ComParity)}
+        wrongParity.Open()
+        Assert.False(wrongParity.IsOpen)
     End Sub
 
     <Fact>

@@ -103,12 +103,31 @@ Public Class RC4Tests
     End Sub
 
     <Fact>
-    Public Sub AsciiStringOverloadsRoundTrip()
-        ' The cipher text is decoded as ASCII, so only a text whose cipher bytes stay below 128
-        ' survives: "pe" under "Wiki" gives 10 21.
+    Public Sub StringOverloadsRoundTrip()
+        ' "pe" under "Wiki" gives 10 21; "Plaintext" under "Key" gives bytes from 128 up, which stay.
         Dim cipher = Security.Cryptography.RC4.GetEncrypt("pe", "Wiki", True)
         Assert.Equal(ChrW(&H10) & "!", cipher)
         Assert.Equal("pe", Security.Cryptography.RC4.GetDecrypt(cipher, "Wiki", True))
+        cipher = Security.Cryptography.RC4.GetEncrypt("Plaintext", "Key", True)
+        Assert.Equal("BBF316E8D940AF0AD3", Medo.Convert.CToHex(cipher.Select(Function(c) CByte(AscW(c))).ToArray()))
+        Assert.Equal("Plaintext", Security.Cryptography.RC4.GetDecrypt(cipher, "Key", True))
+        ' The UTF-16 cipher of this text holds a lone surrogate.
+        Assert.Equal("Plaintext", Security.Cryptography.RC4.GetDecrypt(Security.Cryptography.RC4.GetEncrypt("Plaintext", "Key"), "Key"))
+    End Sub
+
+    <Fact>
+    Public Sub InputStaysAndThreadsDoNotMix()
+        Dim plain = Ascii("Attack at dawn")
+        Security.Cryptography.RC4.GetEncrypt(plain, Ascii("Secret"))
+        Assert.Equal(Ascii("Attack at dawn"), plain)
+        Dim data(4095) As Byte
+        Dim keys = {Ascii("Key"), Ascii("Wiki")}
+        Dim expected = keys.Select(Function(k) Security.Cryptography.RC4.GetEncrypt(data, k)).ToArray()
+        Dim results(399)() As Byte
+        Threading.Tasks.Parallel.For(0, results.Length, Sub(i) results(i) = Security.Cryptography.RC4.GetEncrypt(data, keys(i Mod 2)))
+        For i = 0 To results.Length - 1
+            Assert.Equal(expected(i Mod 2), results(i))
+        Next
     End Sub
 End Class
 
@@ -237,8 +256,9 @@ Public Class HollidayTests
     End Sub
 
     <Fact>
-    Public Sub TimeOfDayMissesEasterButNotFixedDates()
-        Assert.False(Holliday.IsHolliday(New Date(2024, 3, 31, 10, 0, 0)))
+    Public Sub TimeOfDayIsIgnored()
+        Assert.True(Holliday.IsHolliday(New Date(2024, 3, 31, 10, 0, 0)))
+        Assert.True(Holliday.IsHolliday(New Date(2024, 4, 1, 23, 59, 0)))
         Assert.True(Holliday.IsHolliday(New Date(2024, 12, 25, 10, 0, 0)))
     End Sub
 

@@ -638,7 +638,7 @@ Public Class Convert
                     Case 10
                         Return "[LF]" '\n '5C-6E
                     Case 11
-                        Return "[UT]" '\v '5C-76
+                        Return "[VT]" '\v '5C-76
                     Case 12
                         Return "[FF]" '\f '5C-66
                     Case 13
@@ -997,6 +997,7 @@ Public Class Convert
             Case "D" : Return 13
             Case "E" : Return 14
             Case "F" : Return 15
+            Case Else : Throw New FormatException("Not a hex digit: " & value)
         End Select
     End Function
 #End Region
@@ -1273,6 +1274,8 @@ Public Class Convert
                     FinalIndex += 1
                 End While
             End While
+            ' The bits left over, fewer than five, fill the last character from its high end.
+            If BitCount > 0 Then FinalValue(FinalIndex) = CType(Bitwise.ShiftLeft(AccData, 5 - BitCount), Byte)
 
             Dim Result As String
             Dim i As Integer

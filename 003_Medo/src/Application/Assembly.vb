@@ -291,10 +291,11 @@ Namespace Application
                             mnxIsAlreadyStarted = New Mutex(True, "Local\" & Title, ownsMutex)
                         End If
                     Else
+                        ' The Global\ prefix makes the name seen from every user's session.
                         If noExeCheck = False Then
-                            mnxIsAlreadyStarted = New Mutex(True, System.Windows.Forms.Application.ExecutablePath.Replace("\", "/"), ownsMutex)
+                            mnxIsAlreadyStarted = New Mutex(True, "Global\" & System.Windows.Forms.Application.ExecutablePath.Replace("\", "/"), ownsMutex)
                         Else
-                            mnxIsAlreadyStarted = New Mutex(True, Title, ownsMutex)
+                            mnxIsAlreadyStarted = New Mutex(True, "Global\" & Title, ownsMutex)
                         End If
                     End If
                     Return Not ownsMutex

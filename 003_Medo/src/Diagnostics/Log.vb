@@ -140,10 +140,11 @@ Public Class Log
                 Else
                     'write in file
                     Dim xWriter As New System.IO.StreamWriter(FileName, True)
-                    ' The fields are local time, type name, number, text and source, with no
-                    ' quoting. A comma or line break in text adds fields or lines, and exception
-                    ' text always contains line breaks.
-                    xWriter.WriteLine(DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") + "," + type.ToString + "," + number.ToString + "," + text.ToString + "," + source.ToString)
+                    ' The fields are local time, type name, number, text and source. Text and
+                    ' source are put in quotes, with inner quotes doubled, when they hold a comma,
+                    ' a quote or a line break, as exception text always does.
+                    Dim quoted As Func(Of String, String) = Function(field) If(field.IndexOfAny(New Char() {","c, """"c, ChrW(13), ChrW(10)}) < 0, field, """" & field.Replace("""", """""") & """")
+                    xWriter.WriteLine(DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") + "," + type.ToString + "," + number.ToString + "," + quoted(text.ToString) + "," + quoted(source.ToString))
                     xWriter.Close()
                 End If
             Catch ex As Exception

@@ -77,12 +77,12 @@ Public Class Holliday
             Dim xMonth As Integer = [date].Month
             Dim xDay As Integer = [date].Day
 
-            ' GetEaster returns midnight, so these three checks match only when the date has no
+            ' GetEaster returns midnight, so these three checks compare the date without its
             ' time part. The fixed dates below check month and day only.
-            If [date] = GetEaster(xYear) Then Return True
-            If [date] = GetEaster(xYear).AddDays(1) Then Return True
+            If [date].Date = GetEaster(xYear) Then Return True
+            If [date].Date = GetEaster(xYear).AddDays(1) Then Return True
             ' This is sixty days after Easter Sunday.
-            If [date] = GetEaster(xYear).AddDays(60) Then Return True
+            If [date].Date = GetEaster(xYear).AddDays(60) Then Return True
             If xMonth = 1 And xDay = 1 Then Return True
             If xMonth = 1 And xDay = 6 Then Return True
             If xMonth = 5 And xDay = 1 Then Return True

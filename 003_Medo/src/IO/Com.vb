@@ -111,7 +111,7 @@ Namespace IO
         End Function
 
         <DllImport("kernel32.dll", EntryPoint:="EscapeCommFunction")> _
-        Private Shared Function EscapeCommFunction(ByVal hFile As Integer, ByVal ifunc As Long) As Boolean
+        Private Shared Function EscapeCommFunction(ByVal hFile As Integer, ByVal ifunc As Integer) As Boolean
         End Function
 
         <DllImport("kernel32.dll", EntryPoint:="GetCommMask")> _
@@ -595,9 +595,11 @@ Namespace IO
             ' A port number of zero or below leaves the port closed without raising any error.
             If Me.xPort <= 0 Then Return
             Try
+                ' A port that is open already is closed first, so its handle is not lost.
+                Me.Close()
                 ' Share mode 0 asks for exclusive access, so opening a port already held elsewhere
-                ' fails and leaves the handle at -1.
-                Me.xHandle = CreateFile("COM" & Me.xPort.ToString, GENERIC_READ Or GENERIC_WRITE, 0, 0, OPEN_EXISTING, 0, 0)
+                ' fails and leaves the handle at -1. The \\.\ prefix names ports from COM10 up too.
+                Me.xHandle = CreateFile("\\.\COM" & Me.xPort.ToString, GENERIC_READ Or GENERIC_WRITE, 0, 0, OPEN_EXISTING, 0, 0)
                 If Me.xHandle <> -1 Then
                     ' Clears any error state left on the port so it does not hold up later reads
                     ' and writes.
@@ -613,17 +615,22 @@ Namespace IO
 
                     ' The numeric value of Parity indexes "NOEM", the parity letters BuildCommDCB
                     ' accepts, so the letter chosen follows the order of the ComParity members. A
-                    ' value outside 0 to 3 makes Substring throw; the Catch below then skips the
-                    ' remaining setup while the handle stays stored and IsOpen reports true.
+                    ' value outside 0 to 3 makes Substring throw; the Catch below then closes the
+                    ' port again, so IsOpen reports false.
                     Dim parityShort As String = "NOEM".Substring(CInt(Me.xParity), 1)
                     ' Example: 9600 baud, letter N, 8 data bits and 1 stop bit give "baud=9600
                     ' parity=N data=8 stop=1".
                     sSettings = String.Format("baud={0} parity={1} data={2} stop={3}", Me.xBaudRate, parityShort, Me.xDataBits, Me.xStopBits)
                     DCBCommPort = BuildCommDCB(sSettings, MyDCB)
 
-                    DCBCommPort = SetCommState(Me.xHandle, MyDCB)
+                    If DCBCommPort <> 0 Then DCBCommPort = SetCommState(Me.xHandle, MyDCB)
                     MyDCB = CType(Nothing, DCB)
                     sSettings = Nothing
+                    ' Settings that are rejected leave the port closed, as a failed CreateFile does.
+                    If DCBCommPort = 0 Then
+                        Me.Close()
+                        Return
+                    End If
 
                     ' Asks the driver for input and output queues of BufferSize bytes; Read uses
                     ' the same size for its receive buffer.
@@ -634,6 +641,7 @@ Namespace IO
                     Me.Timeout = Me.xTimeout
                 End If
             Catch ex As Exception
+                Me.Close()
             End Try
         End Sub
 
@@ -687,10 +695,9 @@ Namespace IO
                 ' time-out.
                 If waitEvent <> ComEvents.None Then
                     GetCommMask(Me.xHandle, wMask)
-                    ' The mask is replaced only when it shares no bit with waitEvent; if it
-                    ' already holds one requested event it is left as is, and the wait can also
-                    ' end on the other events in it.
-                    If (wMask And waitEvent) = 0 Then SetCommMask(Me.xHandle, waitEvent)
+                    ' The mask is replaced unless it is waitEvent already, so the wait ends only
+                    ' on the requested events.
+                    If wMask <> waitEvent Then SetCommMask(Me.xHandle, waitEvent)
                     ' Without an overlapped structure this blocks until one of the masked events
                     ' occurs; wMask receives the events that fired and is not used afterwards.
                     WaitCommEvent(Me.xHandle, wMask, 0)

@@ -7,8 +7,6 @@ Namespace Security.Cryptography
     ''' </summary>
     Public Class RC4
 
-        Private Shared sBox(255) As Byte
-
         ''' <summary>
         ''' Encrypts data with given key.
         ''' </summary>
@@ -16,6 +14,8 @@ Namespace Security.Cryptography
         ''' <param name="key">Key to use.</param>
         ''' <returns>Encrypted data.</returns>
         Public Overloads Shared Function GetEncrypt(ByVal data As Byte(), ByVal key As Byte()) As Byte()
+            ' Each call has its own state table, so calls on several threads do not mix.
+            Dim sBox(255) As Byte
             Dim i As Integer
 
             For i = 0 To sBox.Length - 1
@@ -34,7 +34,8 @@ Namespace Security.Cryptography
             Dim x As Integer = 0
             Dim y As Integer = 0
 
-            Dim myData() As Byte = data
+            ' The result goes into a copy, so the caller's array keeps its contents.
+            Dim myData() As Byte = If(data Is Nothing, Nothing, CType(data.Clone, Byte()))
 
             For i = 0 To Helper.GetUpperBound(myData)
                 x = (x + 1) Mod 256
@@ -75,9 +76,18 @@ Namespace Security.Cryptography
         ''' <returns>Encrypted data.</returns>
         Public Overloads Shared Function GetEncrypt(ByVal data As String, ByVal key As String, ByVal useAsciiEncoding As Boolean) As String
             If useAsciiEncoding = False Then
-                Return System.Text.Encoding.Unicode.GetString(GetEncrypt(System.Text.Encoding.Unicode.GetBytes(data), System.Text.Encoding.Unicode.GetBytes(key)))
+                ' The UTF-16 code units are copied as they are: cipher text may hold lone
+                ' surrogates, which Encoding.Unicode would replace.
+                Dim chars() As Char = data.ToCharArray
+                Dim bytes(chars.Length * 2 - 1) As Byte
+                Buffer.BlockCopy(chars, 0, bytes, 0, bytes.Length)
+                Buffer.BlockCopy(GetEncrypt(bytes, System.Text.Encoding.Unicode.GetBytes(key)), 0, chars, 0, bytes.Length)
+                Return New String(chars)
             Else
-                Return System.Text.Encoding.ASCII.GetString(GetEncrypt(System.Text.Encoding.ASCII.GetBytes(data), System.Text.Encoding.ASCII.GetBytes(key)))
+                ' Data goes byte for byte through Latin-1, the same as ASCII below 128, so cipher
+                ' bytes from 128 up are kept rather than turned into "?".
+                Dim latin1 As System.Text.Encoding = System.Text.Encoding.GetEncoding(28591)
+                Return latin1.GetString(GetEncrypt(latin1.GetBytes(data), System.Text.Encoding.ASCII.GetBytes(key)))
             End If
         End Function
 

@@ -263,7 +263,7 @@ Namespace Windows.Forms
             End Set
         End Property
 
-        Private xValidateNames As Boolean = False
+        Private xValidateNames As Boolean = True
         ''' <summary>
         ''' Gets or sets a value indicating whether the dialog box accepts only valid Win32 file names.
         ''' </summary>
@@ -322,13 +322,12 @@ Namespace Windows.Forms
             ' stays Nothing and no extension is appended.
             If xAddExtension = True AndAlso xDefaultExt.Length > 0 Then ofn.defExt = xDefaultExt
             If xDereferenceLinks = False Then ofn.flags = ofn.flags Or OpenFileName.OFN_NODEREFERENCELINKS
-            If xRestoreDirectory = True AndAlso xInitialDirectory.Length > 0 Then ofn.initialDir = xInitialDirectory
+            If xInitialDirectory.Length > 0 Then ofn.initialDir = xInitialDirectory
+            If xRestoreDirectory = True Then ofn.flags = ofn.flags Or OpenFileName.OFN_NOCHANGEDIR
             If xMultiSelect = True Then ofn.flags = ofn.flags Or OpenFileName.OFN_ALLOWMULTISELECT
             If xReadOnlyChecked = True Then ofn.flags = ofn.flags Or OpenFileName.OFN_READONLY
             If xShowHelp = True Then ofn.flags = ofn.flags Or OpenFileName.OFN_SHOWHELP
-            ' When the read-only box is hidden, read-only files are also excluded from the
-            ' returned selection.
-            If xShowReadOnly = False Then ofn.flags = ofn.flags Or OpenFileName.OFN_HIDEREADONLY Or OpenFileName.OFN_NOREADONLYRETURN
+            If xShowReadOnly = False Then ofn.flags = ofn.flags Or OpenFileName.OFN_HIDEREADONLY
             If xTitle.Length > 0 Then ofn.title = xTitle
             ' Name validation is on unless disabled, so a False value adds the no-validate flag.
             If xValidateNames = False Then ofn.flags = ofn.flags Or OpenFileName.OFN_NOVALIDATE
@@ -351,7 +350,7 @@ Namespace Windows.Forms
                         xFileNames = Nothing
                         ReDim xFileNames(0)
                         xFileNames(0) = xFileName
-                        If xShowReadOnly = False Then xReadOnlyChecked = ((ofn.flags And OpenFileName.OFN_READONLY) = OpenFileName.OFN_READONLY)
+                        If xShowReadOnly = True Then xReadOnlyChecked = ((ofn.flags And OpenFileName.OFN_READONLY) = OpenFileName.OFN_READONLY)
                     Catch ex As Exception
                         '//  file name is not present... just ignore that.
                     End Try
@@ -386,14 +385,14 @@ Namespace Windows.Forms
                             End If
                             ' FileName always mirrors the first entry of FileNames.
                             xFileName = xFileNames(0)
-                            If xShowReadOnly = False Then xReadOnlyChecked = ((ofn.flags And OpenFileName.OFN_READONLY) = OpenFileName.OFN_READONLY)
+                            If xShowReadOnly = True Then xReadOnlyChecked = ((ofn.flags And OpenFileName.OFN_READONLY) = OpenFileName.OFN_READONLY)
                         End If
                     Catch ex As Exception
                         '//  file name is not present... just ignore that.
                     End Try
                 End If
 
-                xInitialDirectory = ofn.initialDir
+                xInitialDirectory = If(ofn.initialDir, "")
                 Return System.Windows.Forms.DialogResult.OK
             Else
                 Runtime.InteropServices.Marshal.FreeHGlobal(ofn.file)
