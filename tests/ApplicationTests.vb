@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports Medo.Diagnostics
 
 ''' <summary>
-''' M18, M19, M22, M23 and M24.
+''' Assembly facts, the already-started check, the log, localization and the about box.
 ''' </summary>
 Public Class ApplicationTests
 

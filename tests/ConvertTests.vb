@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports Convert = Medo.Convert
 
 ''' <summary>
-''' M1 to M8: Medo.Convert.
+''' Medo.Convert.
 ''' </summary>
 Public Class ConvertTests
 

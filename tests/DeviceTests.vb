@@ -2,7 +2,7 @@ Imports System.Threading
 Imports Medo.IO
 
 ''' <summary>
-''' M25: the open-file dialog through the GetOpenFileName stand-in, where the environment variable
+''' The open-file dialog through the GetOpenFileName stand-in, where the environment variable
 ''' OPENFILENAME holds the user's choice.
 ''' </summary>
 Public Class OpenFileDialogTests
@@ -91,7 +91,7 @@ Public Class SerialCable
 End Class
 
 ''' <summary>
-''' M26: IO.Com through the serial stand-in.
+''' IO.Com through the serial stand-in.
 ''' </summary>
 Public Class ComTests
     Implements IClassFixture(Of SerialCable)

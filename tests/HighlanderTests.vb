@@ -1,7 +1,8 @@
 Imports System.Reflection
 
 ''' <summary>
-''' H1 and H2 through the .NET 10 example, whose named mutexes are seen across processes.
+''' The later-copy check and the hand-off, through the .NET 10 example, whose named mutexes are
+''' seen across processes.
 ''' </summary>
 Public Class HighlanderTests
     Private Shared ReadOnly Example As String = IO.Path.Combine(Child.Root, "001_Highlander", "example", "bin", "Debug", "net10.0", "HighlanderExample.dll")

@@ -3,7 +3,7 @@ Imports Medo
 Imports Medo.Hr
 
 ''' <summary>
-''' M9, M11 to M17: legacy helpers, random, text, RC4 and the Croatian data.
+''' Legacy helpers, random, text, RC4 and the Croatian data.
 ''' </summary>
 Public Class LegacyTests
 

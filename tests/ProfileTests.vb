@@ -2,7 +2,7 @@ Imports Medo.Application
 Imports Microsoft.Win32
 
 ''' <summary>
-''' M10, M20 and M21: values, forms and lists in Mono's registry, under a key of the test's own.
+''' Profile values, forms and lists in Mono's registry, under a key of the test's own.
 ''' </summary>
 Public Class ProfileTests
     Implements IDisposable

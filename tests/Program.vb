@@ -80,31 +80,31 @@ Public Class SampleProbe
         Dim icon = TrayField(Of NotifyIcon)("notMain")
         Dim form = HighlanderSample.Tray.Form
         Dim showItem = TrayField(Of MenuItem)("mnxNotifyShow")
-        Report("S1.IconVisible", OnUi(Function() icon.Visible))
-        Report("S1.IconText", icon.Text)
-        Report("S1.Menu", String.Join(";", icon.ContextMenu.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text & If(m.DefaultItem, "(default)", ""))))
-        Report("S1.WindowVisible", OnUi(Function() form.Visible))
+        Report("IconVisible", OnUi(Function() icon.Visible))
+        Report("IconText", icon.Text)
+        Report("Menu", String.Join(";", icon.ContextMenu.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text & If(m.DefaultItem, "(default)", ""))))
+        Report("WindowVisible", OnUi(Function() form.Visible))
 
         Act(Sub() showItem.PerformClick())
-        Report("S2.ShownByMenu", OnUi(Function() form.Visible))
+        Report("ShownByMenu", OnUi(Function() form.Visible))
         Act(Sub() form.Hide())
         Dim doubleClick = GetType(NotifyIcon).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance)
         Act(Sub() doubleClick.Invoke(icon, {EventArgs.Empty}))
-        Report("S2.ShownByDoubleClick", OnUi(Function() form.Visible))
+        Report("ShownByDoubleClick", OnUi(Function() form.Visible))
 
         Act(Sub() form.Close())
-        Report("S3.VisibleAfterUserClose", OnUi(Function() form.Visible))
-        Report("S3.DisposedAfterUserClose", form.IsDisposed)
+        Report("VisibleAfterUserClose", OnUi(Function() form.Visible))
+        Report("DisposedAfterUserClose", form.IsDisposed)
         Act(Sub() showItem.PerformClick())
-        Report("S3.ShownAgain", OnUi(Function() form.Visible))
+        Report("ShownAgain", OnUi(Function() form.Visible))
 
         Act(Sub() form.Hide())
         Dim raise = CType(GetType(Highlander.Highlander).GetField("NewInstanceDetectedEvent", Hidden).GetValue(Nothing), [Delegate])
         raise.DynamicInvoke(Nothing, New Highlander.NewInstanceEventArgs({"later.exe", "first argument", "second"}))
-        Report("S5.Lines", OnUi(Function() String.Join("|", CType(form.Controls("txtParameters"), TextBox).Lines)))
-        Report("S5.WindowVisible", OnUi(Function() form.Visible))
+        Report("Lines", OnUi(Function() String.Join("|", CType(form.Controls("txtParameters"), TextBox).Lines)))
+        Report("WindowVisible", OnUi(Function() form.Visible))
 
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Report("S4.IconVisibleAtExit", icon.Visible)
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Report("IconVisibleAtExit", icon.Visible)
         form.BeginInvoke(New MethodInvoker(Sub() TrayField(Of MenuItem)("mnxNotifyExit").PerformClick()))
     End Sub
 End Class

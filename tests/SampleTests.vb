@@ -1,5 +1,5 @@
 ''' <summary>
-''' S1 to S5: the sample runs in a child process (Program's "sample" mode), where a probe acts as
+''' The sample runs in a child process (Program's "sample" mode), where a probe acts as
 ''' its user and prints what it sees; the sample's own Exit ends that process.
 ''' </summary>
 Public Class SampleRun
@@ -27,34 +27,34 @@ Public Class SampleTests
 
     <Fact>
     Public Sub StartShowsTrayIconWithMenuAndNoWindow()
-        Assert.Equal("True", Seen("S1.IconVisible"))
-        Assert.Equal("Highlander Sample", Seen("S1.IconText"))
-        Assert.Equal("&Show...(default);-;E&xit", Seen("S1.Menu"))
-        Assert.Equal("False", Seen("S1.WindowVisible"))
+        Assert.Equal("True", Seen("IconVisible"))
+        Assert.Equal("Highlander Sample", Seen("IconText"))
+        Assert.Equal("&Show...(default);-;E&xit", Seen("Menu"))
+        Assert.Equal("False", Seen("WindowVisible"))
     End Sub
 
     <Fact>
     Public Sub ShowItemAndDoubleClickShowTheWindow()
-        Assert.Equal("True", Seen("S2.ShownByMenu"))
-        Assert.Equal("True", Seen("S2.ShownByDoubleClick"))
+        Assert.Equal("True", Seen("ShownByMenu"))
+        Assert.Equal("True", Seen("ShownByDoubleClick"))
     End Sub
 
     <Fact>
     Public Sub UserCloseHidesTheWindowAndShowBringsItBack()
-        Assert.Equal("False", Seen("S3.VisibleAfterUserClose"))
-        Assert.Equal("False", Seen("S3.DisposedAfterUserClose"))
-        Assert.Equal("True", Seen("S3.ShownAgain"))
+        Assert.Equal("False", Seen("VisibleAfterUserClose"))
+        Assert.Equal("False", Seen("DisposedAfterUserClose"))
+        Assert.Equal("True", Seen("ShownAgain"))
     End Sub
 
     <Fact>
     Public Sub ExitEndsTheProgramAndTakesTheIconAway()
         Assert.Equal(0, Run.ExitCode)
-        Assert.Equal("False", Seen("S4.IconVisibleAtExit"))
+        Assert.Equal("False", Seen("IconVisibleAtExit"))
     End Sub
 
     <Fact>
     Public Sub LaterLaunchPutsItsArgumentsOneALineAndShowsTheWindow()
-        Assert.Equal("later.exe|first argument|second", Seen("S5.Lines"))
-        Assert.Equal("True", Seen("S5.WindowVisible"))
+        Assert.Equal("later.exe|first argument|second", Seen("Lines"))
+        Assert.Equal("True", Seen("WindowVisible"))
     End Sub
 End Class
