@@ -604,9 +604,8 @@ Namespace IO
                     ' Clears any error state left on the port so it does not hold up later reads
                     ' and writes.
                     DCBCommPort = ClearCommError(Me.xHandle, Nothing, 0)
-                    ' 12 is PURGE_RXCLEAR (8) Or PURGE_TXCLEAR (4): both driver queues are emptied
-                    ' before the port is configured.
-                    DCBCommPort = PurgeComm(Me.xHandle, 12)
+                    ' Both driver queues are emptied before the port is configured.
+                    DCBCommPort = PurgeComm(Me.xHandle, PURGE_RXCLEAR Or PURGE_TXCLEAR)
 
                     Dim MyDCB As New DCB
                     ' Reading the current state first means the structure handed to BuildCommDCB
@@ -767,9 +766,9 @@ Namespace IO
                 Try
                     Dim lRetVal As Integer
                     With data
-                        ' Both queues (8 Or 4) are purged before every write, so received bytes
-                        ' not yet read are dropped at this point.
-                        PurgeComm(Me.xHandle, 12)
+                        ' Both queues are purged before every write, so received bytes not yet
+                        ' read are dropped at this point.
+                        PurgeComm(Me.xHandle, PURGE_RXCLEAR Or PURGE_TXCLEAR)
                         ' No overlapped structure is passed, so the call blocks until the bytes
                         ' are written or the write time-out runs out.
                         lRetVal = WriteFile(Me.xHandle, .ToArray(), .Length, returnDataCount, 0)
