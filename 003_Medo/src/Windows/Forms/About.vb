@@ -63,7 +63,7 @@ Namespace Windows.Forms
             End Sub
 
             Private Sub frmAbout_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles MyBase.KeyPress
-                If Asc(e.KeyChar) = AscW(Chr(27)) Then Me.Close()
+                If Asc(e.KeyChar) = ByteFriendlyName.ESC Then Me.Close()
             End Sub
 
             Private Sub frmAbout_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
