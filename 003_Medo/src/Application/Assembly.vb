@@ -284,18 +284,18 @@ Namespace Application
                         If noExeCheck = False Then
                             ' Backslashes become slashes because a mutex name may hold a backslash
                             ' only after the Local\ or Global\ prefix.
-                            mnxIsAlreadyStarted = New Mutex(True, "Local\" & System.Windows.Forms.Application.ExecutablePath.Replace("\", "/"), ownsMutex)
+                            mtxIsAlreadyStarted = New Mutex(True, "Local\" & System.Windows.Forms.Application.ExecutablePath.Replace("\", "/"), ownsMutex)
                         Else
                             ' Keyed on the Title attribute, so any assembly with the same title
                             ' counts as the same program.
-                            mnxIsAlreadyStarted = New Mutex(True, "Local\" & Title, ownsMutex)
+                            mtxIsAlreadyStarted = New Mutex(True, "Local\" & Title, ownsMutex)
                         End If
                     Else
                         ' The Global\ prefix makes the name seen from every user's session.
                         If noExeCheck = False Then
-                            mnxIsAlreadyStarted = New Mutex(True, "Global\" & System.Windows.Forms.Application.ExecutablePath.Replace("\", "/"), ownsMutex)
+                            mtxIsAlreadyStarted = New Mutex(True, "Global\" & System.Windows.Forms.Application.ExecutablePath.Replace("\", "/"), ownsMutex)
                         Else
-                            mnxIsAlreadyStarted = New Mutex(True, "Global\" & Title, ownsMutex)
+                            mtxIsAlreadyStarted = New Mutex(True, "Global\" & Title, ownsMutex)
                         End If
                     End If
                     Return Not ownsMutex
@@ -309,7 +309,7 @@ Namespace Application
         ''' were collected, a later copy could create the name afresh. Each call replaces the stored
         ''' mutex.
         ''' </summary>
-        Private Shared mnxIsAlreadyStarted As Mutex
+        Private Shared mtxIsAlreadyStarted As Mutex
 #End Region
 
     End Class
