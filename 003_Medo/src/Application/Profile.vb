@@ -399,7 +399,7 @@ Namespace Application
             Try
                 ' Only a DataSet source is handled; other source types leave the grid as it is. A
                 ' Nothing DataSource throws here and the Catch ends the load.
-                Select Case CType([class].DataSource, Object).GetType.Name
+                Select Case [class].DataSource.GetType.Name
                     Case "DataSet"
                         Dim myDataGridTableStyle As New System.Windows.Forms.DataGridTableStyle()
                         ' The table style is looked up by DataMember when saving, so both methods
@@ -441,7 +441,7 @@ Namespace Application
         Shared Sub Save(ByVal [class] As System.Windows.Forms.DataGrid)
             Dim globalClassName = KeyName & IIf(KeyName.EndsWith("\"), "", "\") & GetClassPath([class])
             Try
-                Select Case CType([class].DataSource, Object).GetType.Name
+                Select Case [class].DataSource.GetType.Name
                     Case "DataSet"
                         Dim i As Integer
                         ' Only the style mapped to DataMember is saved. If no such style exists,
