@@ -971,16 +971,15 @@ Public Class Convert
             Dim Bytes(value.Length \ 2 - 1) As Byte
             Dim t As Integer
             For t = 0 To value.Length - 1 Step 2
-                Bytes(t \ 2) = CByte(pGetHexDigitvalue(value.Substring(t, 1)) * 16 + pGetHexDigitvalue(value.Substring(t + 1, 1)))
+                Bytes(t \ 2) = CByte(GetHexDigitValue(value.Substring(t, 1)) * 16 + GetHexDigitValue(value.Substring(t + 1, 1)))
             Next
             Return Bytes
         Catch ex As Exception
         End Try
     End Function
 
-    Private Shared Function pGetHexDigitvalue(ByVal value As String) As Integer
-        Dim tmpValue As String = value.ToUpper
-        Select Case tmpValue
+    Private Shared Function GetHexDigitValue(ByVal value As String) As Integer
+        Select Case value.ToUpper
             Case "0" : Return 0
             Case "1" : Return 1
             Case "2" : Return 2
