@@ -395,9 +395,7 @@ Namespace IO
                     If GetCommModemStatus(Me.xHandle, lpModemStatus) = True Then
                         ' When the port is closed or GetCommModemStatus fails, the getter ends
                         ' without Return, which yields False.
-                        Dim value As Boolean = If((lpModemStatus And MS_RLSD_ON) <> 0, True, False)
-                        lpModemStatus = 0
-                        Return value
+                        Return (lpModemStatus And MS_RLSD_ON) <> 0
                     End If
                 End If
             End Get
@@ -412,9 +410,7 @@ Namespace IO
                 If Me.xHandle <> -1 Then
                     Dim lpModemStatus As Integer
                     If GetCommModemStatus(Me.xHandle, lpModemStatus) = True Then
-                        Dim value As Boolean = If((lpModemStatus And MS_CTS_ON) <> 0, True, False)
-                        lpModemStatus = 0
-                        Return value
+                        Return (lpModemStatus And MS_CTS_ON) <> 0
                     End If
                 End If
             End Get
@@ -429,9 +425,7 @@ Namespace IO
                 If Me.xHandle <> -1 Then
                     Dim lpModemStatus As Integer
                     If GetCommModemStatus(Me.xHandle, lpModemStatus) = True Then
-                        Dim value As Boolean = If((lpModemStatus And MS_DSR_ON) <> 0, True, False)
-                        lpModemStatus = 0
-                        Return value
+                        Return (lpModemStatus And MS_DSR_ON) <> 0
                     End If
                 End If
             End Get
@@ -447,9 +441,7 @@ Namespace IO
                 If Me.xHandle <> -1 Then
                     Dim lpModemStatus As Integer
                     If GetCommModemStatus(Me.xHandle, lpModemStatus) = True Then
-                        Dim value As Boolean = If((lpModemStatus And MS_RING_ON) <> 0, True, False)
-                        lpModemStatus = 0
-                        Return value
+                        Return (lpModemStatus And MS_RING_ON) <> 0
                     End If
                 End If
             End Get
