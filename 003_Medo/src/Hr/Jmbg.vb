@@ -38,30 +38,30 @@ Public Class Jmbg
                 '5 Divide the total by 11. The remainder of the division operation should be a number between 0 and 10. If the remainder is 0, the result is 0; if the remainder is 1 the result is invalid; for all other remainders subtract the remainder from 11 above to get the result.
                 Dim xKontrolnaCifra As Integer
 
-                ' xInteger holds the weights 7,6,5,4,3,2 twice, one for each of the first twelve
+                ' xWeights holds the weights 7,6,5,4,3,2 twice, one for each of the first twelve
                 ' digits. xByte holds the ASCII codes of the input.
-                Dim xInteger As Byte()
+                Dim xWeights As Byte()
                 Dim xByte As Byte()
-                ReDim xInteger(11)
-                xInteger(0) = 7
-                xInteger(1) = 6
-                xInteger(2) = 5
-                xInteger(3) = 4
-                xInteger(4) = 3
-                xInteger(5) = 2
-                xInteger(6) = 7
-                xInteger(7) = 6
-                xInteger(8) = 5
-                xInteger(9) = 4
-                xInteger(10) = 3
-                xInteger(11) = 2
+                ReDim xWeights(11)
+                xWeights(0) = 7
+                xWeights(1) = 6
+                xWeights(2) = 5
+                xWeights(3) = 4
+                xWeights(4) = 3
+                xWeights(5) = 2
+                xWeights(6) = 7
+                xWeights(7) = 6
+                xWeights(8) = 5
+                xWeights(9) = 4
+                xWeights(10) = 3
+                xWeights(11) = 2
                 ' Characters outside ASCII become bytes that fail the 48 to 57 digit test.
                 xByte = System.Text.Encoding.ASCII.GetBytes(jmbg)
                 ' Example: the digits 010199071000 give 0+6+0+4+27+18+0+42+5+0+0+0 = 102. Then 102
                 ' Mod 11 = 3, so the control digit is 11-3 = 8.
                 For xCount As Integer = 0 To 11
                     If xByte(xCount) >= 48 And xByte(xCount) <= 57 Then 'jmbg is numeric
-                        xKontrolnaCifra += ((xByte(xCount) - 48) * xInteger(xCount))
+                        xKontrolnaCifra += ((xByte(xCount) - 48) * xWeights(xCount))
                     Else
                         Return False
                     End If
@@ -123,27 +123,27 @@ Public Class Jmbg
                 '5 Divide the total by 11. The remainder of the division operation should be a number between 0 and 10. If the remainder is 0, the result is 0; if the remainder is 1 the result is invalid; for all other remainders subtract the remainder from 11 above to get the result.
                 Dim xKontrolnaCifra As Integer
 
-                Dim xInteger As Byte()
+                Dim xWeights As Byte()
                 Dim xByte As Byte()
-                ReDim xInteger(11)
-                xInteger(0) = 7
-                xInteger(1) = 6
-                xInteger(2) = 5
-                xInteger(3) = 4
-                xInteger(4) = 3
-                xInteger(5) = 2
-                xInteger(6) = 7
-                xInteger(7) = 6
-                xInteger(8) = 5
-                xInteger(9) = 4
-                xInteger(10) = 3
-                xInteger(11) = 2
+                ReDim xWeights(11)
+                xWeights(0) = 7
+                xWeights(1) = 6
+                xWeights(2) = 5
+                xWeights(3) = 4
+                xWeights(4) = 3
+                xWeights(5) = 2
+                xWeights(6) = 7
+                xWeights(7) = 6
+                xWeights(8) = 5
+                xWeights(9) = 4
+                xWeights(10) = 3
+                xWeights(11) = 2
                 xByte = System.Text.Encoding.ASCII.GetBytes(jmbg)
                 ' Only positions 7 to 11 can still fail here, since the first seven characters are
                 ' already the digits of a formatted date.
                 For xCount As Integer = 0 To 11
                     If xByte(xCount) >= 48 And xByte(xCount) <= 57 Then 'jmbg is numeric
-                        xKontrolnaCifra += ((xByte(xCount) - 48) * xInteger(xCount))
+                        xKontrolnaCifra += ((xByte(xCount) - 48) * xWeights(xCount))
                     Else
                         Return ""
                     End If
