@@ -15,7 +15,7 @@ Namespace IO
         CTS = 8
         DSR = 16
         RLSD = 32
-        [Break] = 64
+        Break = 64
         [Error] = 128
         Ring = 256
         PrinterError = 512
