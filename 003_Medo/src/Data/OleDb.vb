@@ -1,5 +1,3 @@
-#If Not Framework2 Then
-#End If
 Imports System.Data.OleDb
 Imports System.IO
 
