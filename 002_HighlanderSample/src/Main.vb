@@ -56,7 +56,7 @@ Public Class Tray
     Shared Sub New()
         frmMain.CreateControl()
         ' Invoke needs a window handle even if the form has never been shown.
-        frmMain.Handle.GetType() ' 強制產生 handle
+        frmMain.Handle.GetType()
     End Sub
 
     Public Shared Sub Show()
