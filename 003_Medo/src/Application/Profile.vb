@@ -81,7 +81,7 @@ Namespace Application
                     result = defaultValue
                 End Try
             Else
-                result = CType(System.Configuration.ConfigurationSettings.AppSettings(valueName), String)
+                result = System.Configuration.ConfigurationSettings.AppSettings(valueName)
             End If
 
             ' Every read is written back. The registry then holds the value actually used,
