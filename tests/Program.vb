@@ -83,7 +83,7 @@ Public Class SampleProbe
         Report("IconVisible", OnUi(Function() icon.Visible))
         Report("IconText", icon.Text)
         Report("Menu", String.Join(";", icon.ContextMenu.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text & If(m.DefaultItem, "(default)", ""))))
-        Report("WindowVisible", OnUi(Function() form.Visible))
+        Report("WindowVisibleAtStart", OnUi(Function() form.Visible))
 
         Act(Sub() showItem.PerformClick())
         Report("ShownByMenu", OnUi(Function() form.Visible))
@@ -101,8 +101,8 @@ Public Class SampleProbe
         Act(Sub() form.Hide())
         Dim raise = CType(GetType(Highlander.Highlander).GetField("NewInstanceDetectedEvent", Hidden).GetValue(Nothing), [Delegate])
         raise.DynamicInvoke(Nothing, New Highlander.NewInstanceEventArgs({"later.exe", "first argument", "second"}))
-        Report("Lines", OnUi(Function() String.Join("|", CType(form.Controls("txtParameters"), TextBox).Lines)))
-        Report("WindowVisible", OnUi(Function() form.Visible))
+        Report("LinesOfLaterLaunch", OnUi(Function() String.Join("|", CType(form.Controls("txtParameters"), TextBox).Lines)))
+        Report("WindowShownByLaterLaunch", OnUi(Function() form.Visible))
 
         AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Report("IconVisibleAtExit", icon.Visible)
         form.BeginInvoke(New MethodInvoker(Sub() TrayField(Of MenuItem)("mnxNotifyExit").PerformClick()))

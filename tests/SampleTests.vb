@@ -30,7 +30,7 @@ Public Class SampleTests
         Assert.Equal("True", Seen("IconVisible"))
         Assert.Equal("Highlander Sample", Seen("IconText"))
         Assert.Equal("&Show...(default);-;E&xit", Seen("Menu"))
-        Assert.Equal("False", Seen("WindowVisible"))
+        Assert.Equal("False", Seen("WindowVisibleAtStart"))
     End Sub
 
     <Fact>
@@ -54,7 +54,7 @@ Public Class SampleTests
 
     <Fact>
     Public Sub LaterLaunchPutsItsArgumentsOneALineAndShowsTheWindow()
-        Assert.Equal("later.exe|first argument|second", Seen("Lines"))
-        Assert.Equal("True", Seen("WindowVisible"))
+        Assert.Equal("later.exe|first argument|second", Seen("LinesOfLaterLaunch"))
+        Assert.Equal("True", Seen("WindowShownByLaterLaunch"))
     End Sub
 End Class
